@@ -59,7 +59,7 @@ Public Class report_fir_aspx
         If entitynum = 4 And Len(Request.QueryString("mslink")) > 4 Then
             Dim objConn, rs, strsql, j, ii, i, places, rs1, intl
 
-            objConn = Server.CreateObject("ADODB.Connection")
+            objConn = CreateObject("ADODB.Connection")
             ' The connection string and credentials come from the session, which the
             ' IRequiresSessionState marker makes available here.
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
@@ -124,7 +124,7 @@ Public Class report_fir_aspx
         If entitynum = 4 And Len(Request.QueryString("mslinkplus")) > 4 Then
             Dim objConn, rs, strsql, i, ii, places
 
-            objConn = Server.CreateObject("ADODB.Connection")
+            objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
             ' The sort column and direction come from the session values DIRECT_AIRLINE and
             ' ASC_DESC, so the order of the returned identifiers follows them.
@@ -157,7 +157,7 @@ Public Class report_fir_aspx
             Dim navTable
             Dim latitude, longitude, nav_id, nav_name, nav_code, frequence, chcode, mark, ranges, chnel
 
-            objConn = Server.CreateObject("ADODB.Connection")
+            objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
             ' The catalog row for entitynum gives a table name. The three names below are remapped
             ' to the tables holding the link rows. Any other name leaves navTable as read, and
@@ -333,7 +333,7 @@ Public Class report_fir_aspx
         If entitynum = 7 Then
             Dim objConn, rs, strSQL, i, ii, places, id, query_source, jj, namex
 
-            objConn = Server.CreateObject("ADODB.Connection")
+            objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
 
             query_source = "query_fir_segment"
@@ -401,7 +401,7 @@ Public Class report_fir_aspx
         If entitynum = 7 Then
             Dim objConn, rs, strSQL, i, ii, places, id, query_source, jj, namex
 
-            objConn = Server.CreateObject("ADODB.Connection")
+            objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
 
             query_source = "query_fir_segment"
@@ -439,7 +439,7 @@ Public Class report_fir_aspx
         If entitynum = 8 Then
             Dim objConn, rs, strSQL, i, ii, places, id, query_source, jj, namex
 
-            objConn = Server.CreateObject("ADODB.Connection")
+            objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
 
             query_source = "query_acc_segment"
@@ -579,7 +579,7 @@ Public Class report_fir_aspx
         If entitynum = 30 Then
             Dim objConn, rs, strSQL, places, ii
 
-            objConn = Server.CreateObject("ADODB.Connection")
+            objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
 
             strSQL = "select airway_special_remark_id from wait_line_note where mslink in (" + SqlList(mslink) + ") and mapid = '" + SqlText(mapid) + "'"
@@ -613,7 +613,7 @@ Public Class report_fir_aspx
             Dim objConn, rs, strsql, i, ii, shape, polygonID, boundair_type, places
             Dim rs1, fir_name, range_of_height, boundair_code, scope_desc, boundair_reason, restrict_time
 
-            objConn = Server.CreateObject("ADODB.Connection")
+            objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
             strsql = "select * from mslink_boundair where mslink in (" + SqlList(mslink) + ") and mapid = '" + SqlText(mapid) + "'"
             rs = objConn.Execute(strsql)
