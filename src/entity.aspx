@@ -1,0 +1,1 @@
+<%@ Page Inherits="ASP.report_fir_aspx" %>
