@@ -1,3 +1,7 @@
+' Visual Basic's CreateObject on Mono loads every assembly beside the caller to find ADODB.Connection;
+' with test classes in parallel, a test once failed there with "Cannot create ActiveX component".
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs a page in-process with a session filled from src/web.config, as Global.asax fills it, and
 ''' puts test rows into the database of the same settings.
