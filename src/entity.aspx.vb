@@ -658,7 +658,7 @@ Public Class report_fir_aspx
                     End If
                 End If
 
-                rs1 = rs1 + "<td>" + "情报区名称：" + fir_name + "&nbsp;" + "</td>"
+                rs1 = "<td>" + "情报区名称：" + fir_name + "&nbsp;" + "</td>"
                 rs1 = rs1 + "<td>" + "高度上下限：" + range_of_height + "&nbsp;" + "</td>"
                 rs1 = rs1 + "<td>" + "边界类型：" + shape + "&nbsp;" + "</td><tr>"
                 rs1 = rs1 + "<td>" + "限制区代码：" + boundair_code + "&nbsp;" + "</td>"

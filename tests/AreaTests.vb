@@ -47,7 +47,7 @@ Public Class AreaTests
             db.Add("boundair_polygon", "B1", "3910", "11610")
             Dim page As New CallerPage With {.Job = Function(p) p.restrict("9", "9701,9702", "1")}
             Dim html = Run(page, "")
-            Assert.Contains("<font color = #CC6600>ZBR1限制区信息</font></td></table><table border = 1>" &
+            Assert.Contains("<font color = #CC6600>ZBR1限制区信息</font></td></table>" &
                             "<table border = 1><td>情报区名称：北京&nbsp;</td><td>高度上下限：0-3000&nbsp;</td><td>边界类型：多边形&nbsp;</td><tr>" &
                             "<td>限制区代码：ZBR1&nbsp;</td><td>限制区类型：R:限制区&nbsp;</td>" &
                             "<td rowspan=3><table><td>序号</td><td>纬度</td><td>经度</td><tr><td>0&nbsp;</td><td>N3900&nbsp;</td><td>E11600&nbsp;</td>" &
