@@ -75,11 +75,12 @@ Public Class report_fir_aspx
                     Response.Write("<table border = 1>")
                     Response.Write("<td>机场名称：" + ii.Fields("name").value + "&nbsp;" + "</td>")
                     Response.Write("<td>机场类型：" + ii.Fields("type").value + "&nbsp;" + "</td>")
-                    ' intl is declared outside the row loop. A value other than "1" or "0" leaves
-                    ' the text from the previous airport, or nothing for the first airport.
-                    If ii.Fields("is_international").value = "1" Then
+                    ' intl starts empty for each airport, so a value other than "1" or "0", or
+                    ' null, shows nothing.
+                    intl = ""
+                    If ii.Fields("is_international").value & "" = "1" Then
                         intl = "是"
-                    ElseIf ii.Fields("is_international").value = "0" Then
+                    ElseIf ii.Fields("is_international").value & "" = "0" Then
                         intl = "否"
                     End If
                     Response.Write("<td>国际机场：" + intl + "&nbsp;" + "</td>")
