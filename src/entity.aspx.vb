@@ -336,6 +336,7 @@ Public Class report_fir_aspx
 
             objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
+            Try
 
             query_source = "query_fir_segment"
 
@@ -391,7 +392,9 @@ Public Class report_fir_aspx
                 rs.movenext
             End While
 
-            objConn.close
+            Finally
+                objConn.close
+            End Try
         End If
     End Function
 
@@ -404,6 +407,7 @@ Public Class report_fir_aspx
 
             objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
+            Try
 
             query_source = "query_fir_segment"
 
@@ -424,7 +428,9 @@ Public Class report_fir_aspx
                 End If
                 rs.movenext
             End While
-            objConn.close
+            Finally
+                objConn.close
+            End Try
         End If
 
         ' Same trimming as codes_airport, so "F1,F2," becomes "F1,F2", and no matching region
