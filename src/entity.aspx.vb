@@ -22,7 +22,7 @@ Public Class report_fir_aspx
     ''' becomes "101,102". Input with none of these characters returns "".
     ''' </summary>
     Private Function SqlList(ByVal value) As String
-        Dim s As String = CStr(value & "")
+        Dim s As String = value & ""
         Dim ch As String
         Dim k As Integer
         SqlList = ""
@@ -270,7 +270,7 @@ Public Class report_fir_aspx
                     Response.Write("<tr><td>名称：" + nav_name + "&nbsp;" + "</td>")
                     Response.Write("<td>报告点类型：" + ranges + "&nbsp;" + "</td>")
                     Response.Write("<td>纬度：N" + latitude + "&nbsp;" + "</td>")
-                    Response.Write("<td>DME波道：" & CStr(chnel) & "&nbsp;" & "</td><tr>")
+                    Response.Write("<td>DME波道：" & chnel & "&nbsp;" & "</td><tr>")
                     Response.Write("<td>呼号：" + nav_code + "&nbsp;" + "</td>")
                     Response.Write("<td>频率：" + frequence + "&nbsp;" + "</td>")
                     Response.Write("<td>经度：E" + longitude + "&nbsp;" + "</td>")
@@ -374,7 +374,7 @@ Public Class report_fir_aspx
                 Response.Write("<td>" & "终点经度" & "</td>")
 
                 While Not ii.eof
-                    Response.Write("<tr><td>" & CStr(i) & "&nbsp;" & "</td>")
+                    Response.Write("<tr><td>" & i & "&nbsp;" & "</td>")
                     Response.Write("<td>" + ii.Fields("point1_name").value + "&nbsp;" + "</td>")
                     ' The N and E prefixes are fixed text in front of the stored coordinate
                     ' strings.
@@ -483,7 +483,7 @@ Public Class report_fir_aspx
                 Response.Write("<td>" & "终点经度" & "</td>")
 
                 While Not ii.eof
-                    Response.Write("<tr><td>" & CStr(i) & "&nbsp;" & "</td>")
+                    Response.Write("<tr><td>" & i & "&nbsp;" & "</td>")
                     Response.Write("<td>" + ii.Fields("point1_name").value + "&nbsp;" + "</td>")
                     ' Unlike fir, these coordinates are written with no N/E prefix.
                     Response.Write("<td>" + ii.Fields("point1_latitude").value + "&nbsp;" + "</td>")
