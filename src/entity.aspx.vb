@@ -123,7 +123,7 @@ Public Class report_fir_aspx
         ' The guard reads "mslinkplus" from the query string directly, not the argument. Fewer
         ' than five characters there yields "".
         If entitynum = 4 And Len(Request.QueryString("mslinkplus")) > 4 Then
-            Dim objConn, rs, strsql, i, ii, places
+            Dim objConn, rs, strsql, ii, places
 
             objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
@@ -154,9 +154,9 @@ Public Class report_fir_aspx
 
     Function navid(ByVal entitynum, ByVal mslink, ByVal mapid)
         If (entitynum = 10 Or entitynum = 11 Or entitynum = 12) And Len(Request.QueryString("mslink")) > 4 Then
-            Dim objConn, rs, strsql, i, ii
+            Dim objConn, rs, strsql, ii
             Dim navTable
-            Dim latitude, longitude, nav_id, nav_name, nav_code, frequence, chcode, mark, ranges, chnel
+            Dim latitude, longitude, nav_id, nav_name, nav_code, frequence, chcode, ranges, chnel
 
             objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
@@ -403,19 +403,16 @@ Public Class report_fir_aspx
         codes_fir = ""
 
         If entitynum = 7 Then
-            Dim objConn, rs, strSQL, i, ii, places, id, query_source, jj, namex
+            Dim objConn, rs, strSQL, places, id, jj
 
             objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
             Try
 
-            query_source = "query_fir_segment"
-
             strSQL = "select fir_id from fir_index where mslink in (" + SqlList(mslink) + ")"
             rs = objConn.Execute(strSQL)
 
             While Not rs.eof
-                i = 0 'number for sec point
                 id = "fir_id"
                 places = rs.Fields(id).value
 
@@ -423,7 +420,6 @@ Public Class report_fir_aspx
                 jj = objConn.Execute(strsql)
 
                 If Not jj.eof Then
-                    namex = jj.Fields("name").value
                     codes_fir = codes_fir + jj.Fields("fir_code").value + ","
                 End If
                 rs.movenext
@@ -617,7 +613,7 @@ Public Class report_fir_aspx
     Function restrict(ByVal entitynum, ByVal mslink, ByVal mapid)
         ' Unlike airport and navid, this guard checks the mslink argument itself.
         If (entitynum = 9) And Len(mslink) > 4 Then
-            Dim objConn, rs, strsql, i, ii, shape, polygonID, boundair_type, places
+            Dim objConn, rs, strsql, i, ii, shape, polygonID, boundair_type
             Dim rs1, fir_name, range_of_height, boundair_code, scope_desc, boundair_reason, restrict_time
 
             objConn = CreateObject("ADODB.Connection")
