@@ -57,7 +57,7 @@ Public Class report_fir_aspx
         ' The guard reads the mslink query value, not the argument, and needs more than four
         ' characters. Shorter input writes nothing.
         If entitynum = 4 And Len(Request.QueryString("mslink")) > 4 Then
-            Dim objConn, rs, strsql, j, ii, i, places, rs1, intl
+            Dim objConn, rs, strsql, j, ii, i, places, html, intl
 
             objConn = CreateObject("ADODB.Connection")
             ' The connection string and credentials come from the session, which the
@@ -91,15 +91,15 @@ Public Class report_fir_aspx
                     ' values appear once.
                     strsql = "select distinct a.length,b.brg from physical_runway a,airport_overview b where a.airport_id = b.airport_id and a.airport_id = '" & places & "'"
                     j = objConn.Execute(strsql)
-                    rs1 = "<table><td>" & "序号" & "</td><td>" & "跑道长度" & "</td><td>" & "跑道磁向" & "</td>"
+                    html = "<table><td>" & "序号" & "</td><td>" & "跑道长度" & "</td><td>" & "跑道磁向" & "</td>"
                     While Not j.eof
-                        rs1 = rs1 + "<tr><td>" + CStr(i) + "&nbsp;" + "</td><td>" + CStr(j.Fields(0).value) + "&nbsp;" + "</td><td>" + j.Fields(1).value + "&nbsp;" + "</td>"
+                        html = html + "<tr><td>" + CStr(i) + "&nbsp;" + "</td><td>" + CStr(j.Fields(0).value) + "&nbsp;" + "</td><td>" + j.Fields(1).value + "&nbsp;" + "</td>"
                         j.MoveNext
                         i = i + 1
                     End While
-                    rs1 = rs1 + "</table>"
+                    html = html + "</table>"
                     ' rowspan=3 lets the runway table sit beside all three rows of airport fields.
-                    Response.Write("<td rowspan=3>" + rs1 + "&nbsp;" + "</td><tr>")
+                    Response.Write("<td rowspan=3>" + html + "&nbsp;" + "</td><tr>")
                     Response.Write("<td>机场四字码：" + ii.Fields("identifier").value + "&nbsp;" + "</td>")
                     ' The east/west letter comes from airport_basic_data, but the variation number
                     ' comes from the mslink_airport row in rs. Both recordsets must still be on
@@ -614,7 +614,7 @@ Public Class report_fir_aspx
         ' Unlike airport and navid, this guard checks the mslink argument itself.
         If (entitynum = 9) And Len(mslink) > 4 Then
             Dim objConn, rs, strsql, i, ii, shape, polygonID, boundair_type
-            Dim rs1, fir_name, range_of_height, boundair_code, scope_desc, boundair_reason, restrict_time
+            Dim html, fir_name, range_of_height, boundair_code, scope_desc, boundair_reason, restrict_time
 
             objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
@@ -623,8 +623,8 @@ Public Class report_fir_aspx
 
             While Not rs.eof
                 Response.Write("<table><td>" + "<font color = #CC6600>" + rs.Fields("boundair_code").value + "限制区信息" + "</font></td></table>")
-                rs1 = "<table border = 1>"
-                Response.Write(rs1)
+                html = "<table border = 1>"
+                Response.Write(html)
                 fir_name = rs.Fields("fir_name").value
                 range_of_height = rs.Fields("range_of_height").value
                 boundair_code = rs.Fields("boundair_code").value
@@ -661,12 +661,12 @@ Public Class report_fir_aspx
                     End If
                 End If
 
-                rs1 = "<td>" + "情报区名称：" + fir_name + "&nbsp;" + "</td>"
-                rs1 = rs1 + "<td>" + "高度上下限：" + range_of_height + "&nbsp;" + "</td>"
-                rs1 = rs1 + "<td>" + "边界类型：" + shape + "&nbsp;" + "</td><tr>"
-                rs1 = rs1 + "<td>" + "限制区代码：" + boundair_code + "&nbsp;" + "</td>"
-                rs1 = rs1 + "<td>" + "限制区类型：" + boundair_type + "&nbsp;" + "</td>"
-                Response.Write(rs1)
+                html = "<td>" + "情报区名称：" + fir_name + "&nbsp;" + "</td>"
+                html = html + "<td>" + "高度上下限：" + range_of_height + "&nbsp;" + "</td>"
+                html = html + "<td>" + "边界类型：" + shape + "&nbsp;" + "</td><tr>"
+                html = html + "<td>" + "限制区代码：" + boundair_code + "&nbsp;" + "</td>"
+                html = html + "<td>" + "限制区类型：" + boundair_type + "&nbsp;" + "</td>"
+                Response.Write(html)
 
                 If shape = "多边形" Then
                     i = 0
