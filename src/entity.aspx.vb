@@ -332,7 +332,7 @@ Public Class report_fir_aspx
         ' entitynum arrives as a query string, and this comparison converts it to a number, so "7"
         ' and "07" both match.
         If entitynum = 7 Then
-            Dim objConn, rs, strSQL, i, ii, places, id, query_source, jj, namex
+            Dim objConn, rs, strSQL, i, ii, places, id, query_source, jj, area_name
 
             objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
@@ -352,10 +352,10 @@ Public Class report_fir_aspx
                 strsql = "select name from fir where fir_id = '" & places & "'"
                 jj = objConn.Execute(strsql)
 
-                ' namex is declared outside the loop. If fir has no row, the heading reuses the
-                ' previous region's name, or shows none for the first region.
+                ' area_name is declared outside the loop. If fir has no row, the heading reuses
+                ' the previous region's name, or shows none for the first region.
                 If Not jj.eof Then
-                    namex = jj.Fields("name").value
+                    area_name = jj.Fields("name").value
                 End If
 
                 ' Each row of query_fir_segment is one boundary segment with a start and an end
@@ -363,7 +363,7 @@ Public Class report_fir_aspx
                 strSQL = "select * from " + query_source + " where " + id + " = '" + CStr(places) + "'"
                 ii = objConn.Execute(strSQL)
 
-                Response.Write("<table><td>" + "<font color = #CC6600>" + namex + "情报区边界信息" + "</font></td></table>")
+                Response.Write("<table><td>" + "<font color = #CC6600>" + area_name + "情报区边界信息" + "</font></td></table>")
                 Response.Write("<table border = 1>")
                 Response.Write("<td>" & "序号" & "</td>")
                 Response.Write("<td>" & "起点名称" & "</td>")
@@ -440,7 +440,7 @@ Public Class report_fir_aspx
 
     Function acc(ByVal entitynum, ByVal mslink, ByVal mapid)
         If entitynum = 8 Then
-            Dim objConn, rs, strSQL, i, ii, places, id, query_source, jj, namex
+            Dim objConn, rs, strSQL, i, ii, places, id, query_source, jj, area_name
 
             objConn = CreateObject("ADODB.Connection")
             objConn.Open(Session("DATABASE_AIS"), Session("USERNAME_AIS"), Session("PASSWORD_AIS"))
@@ -458,17 +458,17 @@ Public Class report_fir_aspx
                 strsql = "select name from acc where acc_id = '" & places & "'"
                 jj = objConn.Execute(strsql)
 
-                ' As in fir, a missing acc row leaves namex from the previous control area, and
-                ' all three headings of this area use it.
+                ' As in fir, a missing acc row leaves area_name from the previous control area,
+                ' and all three headings of this area use it.
                 If Not jj.eof Then
-                    namex = jj.Fields("name").value
+                    area_name = jj.Fields("name").value
                 End If
 
 
                 strSQL = "select * from " + query_source + " where " + id + " = '" + CStr(places) + "'"
                 ii = objConn.Execute(strSQL)
 
-                Response.Write("<table><td>" + "<font color = #CC6600>" + namex + "管制区边界信息" + "</font></td></table>")
+                Response.Write("<table><td>" + "<font color = #CC6600>" + area_name + "管制区边界信息" + "</font></td></table>")
                 Response.Write("<table border = 1>")
                 Response.Write("<td>" & "序号" & "</td>")
                 Response.Write("<td>" & "起点名称" & "</td>")
@@ -494,7 +494,7 @@ Public Class report_fir_aspx
                 End While
                 Response.Write("</table>")
 
-                Response.Write("<table><td>" + "<font color = #CC6600>" + namex + "管制区甚高频率通信信息" + "</font></td></table>")
+                Response.Write("<table><td>" + "<font color = #CC6600>" + area_name + "管制区甚高频率通信信息" + "</font></td></table>")
                 Response.Write("<table border = 1>")
                 Response.Write("<td>区域</td>")
                 Response.Write("<td>第一主频</td>")
@@ -549,7 +549,7 @@ Public Class report_fir_aspx
                 Response.Write("</table>")
 
                 '-------------------------------High Frequency-------------------------------------------------
-                Response.Write("<table><td>" + "<font color = #CC6600>" + namex + "管制区高频率通信信息" + "</font></td></table>")
+                Response.Write("<table><td>" + "<font color = #CC6600>" + area_name + "管制区高频率通信信息" + "</font></td></table>")
                 Response.Write("<table border = 1>")
                 Response.Write("<td>日频</td>")
                 Response.Write("<td>夜频</td>")
